@@ -87,10 +87,10 @@ Public Class frmDatenaustausch
                 Exit Sub
             End If
 
-            ' Pfad der Datei herausfinden: alles bis zum letzten \
-            pfad = Dateiname.Substring(0, Dateiname.LastIndexOf("\"))
+            ' Pfad der Datei herausfinden
+            pfad = IO.Path.GetDirectoryName(Dateiname)
             ' Dateiname selbst
-            strDateiname = (Dateiname.Substring(Dateiname.LastIndexOf("\") + 1))
+            strDateiname = IO.Path.GetFileName(Dateiname)
             ' Progress läuft
             ProgressLäuft()
 
@@ -107,10 +107,8 @@ Public Class frmDatenaustausch
             xmlDocu.AppendChild(xmlListe)
             ProgressLäuft()
 
-            ' CLSID von Visio Application holen
-            Dim guidVisio As New Guid("{00021A20-0000-0000-C000-000000000046}")
             ' Starte das Visio-Programm
-            visApp = Activator.CreateInstance(Type.GetTypeFromCLSID(guidVisio))
+            visApp = New Visio.Application
             ProgressLäuft()
 
             ' Visio unsichtbar im Hintergrund ausführen

@@ -136,7 +136,7 @@ Public Class frmDatenaustausch
                     If visShape.SectionExists(243, Visio.VisExistsFlags.visExistsAnywhere) = -1 Then
 
                         ' Alle Einträge in dieser Sektion durchlaufen
-                        For i = 0 To visShape(243) - 1
+                        For i = 0 To visShape.RowCount(243) - 1
 
                             ' Neuen XML-Knoten erzeugen
                             xmlElemDaten = xmlDocu.CreateElement("Daten" & i)
@@ -161,9 +161,11 @@ Public Class frmDatenaustausch
 
             ' Schliesse die Datei
             visDocu.Close()
+            visDocu = Nothing
 
             ' Visio quittieren
             visApp.Quit()
+            visApp = Nothing
 
             ' Erstelle die XSLT-Transformationsdatei
             TranformationsdateiErstellen(pfad)
@@ -183,10 +185,12 @@ Public Class frmDatenaustausch
         Catch err As Exception
             MessageBox.Show("es trat ein Fehler auf:" & Chr(13) & err.Message)
         Finally
-            ' Objekte freigeben
+            ' Objekte freigeben; nach einem Fehler Datei schliessen und Visio quittieren
             visShape = Nothing
             visPage = Nothing
+            If visDocu IsNot Nothing Then visDocu.Close()
             visDocu = Nothing
+            If visApp IsNot Nothing Then visApp.Quit()
             visApp = Nothing
         End Try
 
@@ -222,7 +226,7 @@ Public Class frmDatenaustausch
 
         ' Elemente und Attribute
         ' 1. Element: StyleSheet
-        xmlElemWurzel = xmlDocu.CreateElement("xsl", "stylesheet", "xsl")
+        xmlElemWurzel = xmlDocu.CreateElement("xsl", "stylesheet", "http://www.w3.org/1999/XSL/Transform")
         xmlDocu.AppendChild(xmlElemWurzel)
         ' Attribute hinzufügen
         ' Attribut anlegen
@@ -327,7 +331,7 @@ Public Class frmDatenaustausch
         For zaehler = 1 To 5
             xmlElemTH = xmlDocu.CreateElement("th")
             xmlElemTR.AppendChild(xmlElemTH)
-            xmlElemTH.InnerText = "Daten0" & zaehler.ToString
+            xmlElemTH.InnerText = "Daten" & (zaehler - 1).ToString
         Next
         ' Verarbeitung befehl einfügen immer jeder XML-Datensatz in der XSLT Datei nur einmal erwähnen
         xmlElemTRI = xmlDocu.CreateElement("xsl:for-each", "http://www.w3.org/1999/XSL/Transform")

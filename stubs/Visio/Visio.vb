@@ -64,7 +64,7 @@ Public Class Shape
         End Get
     End Property
 
-    Default Public ReadOnly Property RowCount(Section As Short) As Short
+    Public ReadOnly Property RowCount(Section As Short) As Short
         Get
             Return Me.Section(Section).Rows.Count
         End Get
